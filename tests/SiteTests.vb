@@ -94,6 +94,33 @@ Public Class SiteTests
         Assert.Equal("empty", browser.Open("/CacheProbe.aspx"))
     End Sub
 
+    <Fact>
+    Public Sub License_SavedFromTheViewsMenu()
+        Dim license As String = Path.Combine(Site, "Portals/0/IxbeDor_License/ixbedor_hitcounter_license.xml")
+        Dim browser As New Browser
+        browser.Open(Browser.View(60))
+        browser.Open(WebUtility.HtmlDecode(Regex.Match(browser.Page, "href=""([^""]*)"">License<").Groups(1).Value))
+        browser.Post("btnUpdate", "txtLicenseTo", "Ann & Co <Ltd>", "txtLicenseKey", "KEY-1")
+        Assert.Equal(Browser.View(60), browser.Url.PathAndQuery)
+        Assert.Equal({"Module=IxbeDor HitCounter", "LicenseTo=Ann & Co <Ltd>", "Version=1.4.0", "LicenseKey=KEY-1"}, LicenseValues(license))
+
+        browser.Open(Browser.View(60) & "&ctl=license&mid=60")
+        browser.Post("btnUpdate", "txtLicenseTo", "Bob", "txtLicenseKey", "KEY-2")
+        Assert.Equal({"Module=IxbeDor HitCounter", "LicenseTo=Bob", "Version=1.4.0", "LicenseKey=KEY-2"}, LicenseValues(license))
+
+        File.Delete(license)
+        browser.Open(Browser.View(60) & "&ctl=license&mid=60")
+        browser.Post("btnBack", "txtLicenseTo", "Carl", "txtLicenseKey", "KEY-3")
+        Assert.Equal(Browser.View(60), browser.Url.PathAndQuery)
+        Assert.False(File.Exists(license))
+    End Sub
+
+    Private Shared Function LicenseValues(ByVal license As String) As String()
+        Dim xmldocread As New Xml.XmlDocument
+        xmldocread.Load(license)
+        Return xmldocread.SelectNodes("/IxbeDor/*").Cast(Of Xml.XmlNode).Select(Function(node) node.Name & "=" & node.InnerText).ToArray()
+    End Function
+
     Private Shared Sub EndSession(ByVal browser As Browser)
         browser.Cookies.GetCookies(New Uri(Browser.Root))("ASP.NET_SessionId").Expired = True
     End Sub
