@@ -36,7 +36,10 @@ Namespace Framework
                     Next
                 Next
             Next
-            Throw New HttpException(404, "No module control under the key " & key)
+            ' No control under that key: the page answers 404.
+            Response.StatusCode = 404
+            Response.End()
+            Return Nothing
         End Function
     End Class
 End Namespace
