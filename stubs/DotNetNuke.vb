@@ -64,9 +64,9 @@ Namespace Services.Localization
     Public Class Localization
         ''' <summary>The value of key in the resource file resourceFile &amp; ".resx" (a virtual path); Nothing when it has no such key.</summary>
         Public Shared Function GetString(ByVal key As String, ByVal resourceFile As String) As String
-            Dim resx As New System.Xml.XmlDocument
+            Dim resx As New XmlDocument
             resx.Load(HttpContext.Current.Server.MapPath(resourceFile & ".resx"))
-            For Each value As System.Xml.XmlNode In resx.SelectNodes("/root/data[@name]/value")
+            For Each value As XmlNode In resx.SelectNodes("/root/data[@name]/value")
                 If value.ParentNode.Attributes("name").Value = key Then Return value.InnerText
             Next
             Return Nothing
