@@ -118,6 +118,7 @@ Public Class UC_HitCounterSettings
     End Sub
 
     Protected Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
+        If Not Page.IsValid Then Exit Sub
         _HitCounterSetting = New HitCounterInfo
         _HitCounter = New HitCounterController
 
@@ -126,7 +127,7 @@ Public Class UC_HitCounterSettings
 
         _HitCounterSetting.NumberLength = CInt(Val(txtNumberLength.Text))
         _HitCounterSetting.Template = txtTemplate.Text
-        _HitCounterSetting.Hits = Convert.ToDouble(txtInitialHits.Text)
+        _HitCounterSetting.Hits = Val(txtInitialHits.Text)
         _HitCounterSetting.CookiesExpiryDays = CInt(Val(txtCookiesExpiryDays.Text))
         If _HitCounterSetting.CookiesExpiryDays <= 0 Then _HitCounterSetting.CookiesExpiryDays = 30
         _HitCounterSetting.HitOption = CInt(Val(ddHitOption.SelectedValue))

@@ -61,16 +61,17 @@ Public Module Utils
             Dim wreq As WebRequest = WebRequest.Create(url)
 
             ' Get the response instance.
-            Dim wresp As WebResponse = wreq.GetResponse()
+            Using wresp As WebResponse = wreq.GetResponse()
 
-            ' Get the response stream.
-            Dim reader As New StreamReader(wresp.GetResponseStream())
+                ' Get the response stream.
+                Using reader As New StreamReader(wresp.GetResponseStream())
 
-            ' Read the response stream (html source).
-            reponseData = reader.ReadToEnd()
+                    ' Read the response stream (html source).
+                    reponseData = reader.ReadToEnd()
 
 
-            reader.Close()
+                End Using
+            End Using
         Catch ex As Exception
             Return reponseData
         End Try
@@ -103,7 +104,8 @@ Public Module Utils
         HttpContext.Current.Response.Cookies.Add(cookieObj)
     End Sub
     Public Function GenerateRandomNumber(ByVal min As Integer, ByVal max As Integer) As Integer
-        Dim overObj As New Random
+        ' Seeded from a new Guid, not the clock, so calls within one clock tick don't repeat.
+        Dim overObj As New Random(Guid.NewGuid().GetHashCode())
         ' max is exclusive, so (1, 10) yields 1 to 9; min greater than max throws.
         Dim overInteger As Integer = overObj.Next(min, max)
         Return overInteger
@@ -116,7 +118,7 @@ Public Module Utils
         cookieObj = HttpContext.Current.Request.Cookies(cookieName)
 
         If Not (cookieObj Is Nothing) Then
-            rValue = cookieObj.Item(cookieName).ToString()
+            rValue = If(cookieObj.Item(cookieName), "")
         Else
             ' A missing cookie is answered with the default and also sent back, so the next
             ' request carries it.

@@ -32,6 +32,9 @@ Public Class SiteTests
 
         browser.Post("btnBack", "txtNumberLength", "9")
         Assert.Equal("0044", browser.Count())
+
+        browser.SaveSettings(21, 0, "1", "")
+        Assert.Equal("1", browser.Count())
     End Sub
 
     <Fact>
