@@ -17,20 +17,20 @@ Public Module Utils
     ''' their cached data too.
     ''' </summary>
     Public Sub ClearCaches()
-        Dim overIs As IDictionaryEnumerator = HttpContext.Current.Cache.GetEnumerator()
+        Dim cacheEnumerator As IDictionaryEnumerator = HttpContext.Current.Cache.GetEnumerator()
 
-        While (overIs.MoveNext())
-            RemoveCache(overIs.Key.ToString())
+        While (cacheEnumerator.MoveNext())
+            RemoveCache(cacheEnumerator.Key.ToString())
         End While
     End Sub
     Public Sub ClearCaches(ByVal cacheName As String)
-        Dim overIs As IDictionaryEnumerator = HttpContext.Current.Cache.GetEnumerator()
+        Dim cacheEnumerator As IDictionaryEnumerator = HttpContext.Current.Cache.GetEnumerator()
 
-        While (overIs.MoveNext())
+        While (cacheEnumerator.MoveNext())
             ' The match is a case-sensitive substring test, and a blank cacheName matches every
             ' key and clears the whole cache.
-            If overIs.Key.ToString().IndexOf(cacheName.Trim()) >= 0 Then
-                RemoveCache(overIs.Key.ToString())
+            If cacheEnumerator.Key.ToString().IndexOf(cacheName.Trim()) >= 0 Then
+                RemoveCache(cacheEnumerator.Key.ToString())
             End If
         End While
     End Sub
@@ -54,7 +54,7 @@ Public Module Utils
     ''' page.
     ''' </summary>
     Public Function GetWebHtmlSourceCode(ByVal url As String) As String
-        Dim reponseData As String = ""
+        Dim responseData As String = ""
         Try
 
 
@@ -67,15 +67,15 @@ Public Module Utils
                 Using reader As New StreamReader(wresp.GetResponseStream())
 
                     ' Read the response stream (html source).
-                    reponseData = reader.ReadToEnd()
+                    responseData = reader.ReadToEnd()
 
 
                 End Using
             End Using
         Catch ex As Exception
-            Return reponseData
+            Return responseData
         End Try
-        Return reponseData
+        Return responseData
     End Function
 
     Public Function ModuleVersion() As String
@@ -105,10 +105,9 @@ Public Module Utils
     End Sub
     Public Function GenerateRandomNumber(ByVal min As Integer, ByVal max As Integer) As Integer
         ' Seeded from a new Guid, not the clock, so calls within one clock tick don't repeat.
-        Dim overObj As New Random(Guid.NewGuid().GetHashCode())
+        Dim generator As New Random(Guid.NewGuid().GetHashCode())
         ' max is exclusive, so (1, 10) yields 1 to 9; min greater than max throws.
-        Dim overInteger As Integer = overObj.Next(min, max)
-        Return overInteger
+        Return generator.Next(min, max)
     End Function
 
     Public Function GetCookie(ByVal cookieName As String, ByVal defaultValue As String, ByVal expireDays As Integer) As String
@@ -137,7 +136,7 @@ Public Module Utils
 
     Public Function GetDomainName() As String
         Dim uri As Uri = HttpContext.Current.Request.Url
-        Dim strDomain As String = uri.Host.ToString()
+        Dim strDomain As String = uri.Host
         Return IxbeDor.Modules.HitCounter.DomainController.GetDomainFromUrl(strDomain)
     End Function
     Public Function CInteger(ByVal obj As Object) As Integer
