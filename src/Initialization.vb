@@ -13,7 +13,7 @@ Public Class DomainController
 
         ' With four or more pieces, "a.b.mysite.com" keeps "mysite.com" because "mysite" is longer
         ' than three letters. "shop.example.co.uk" keeps "example.co.uk" because "co" is not.
-        Dim mHostnameSplitArray() As String = hostName.Split(Convert.ToChar("."))
+        Dim mHostnameSplitArray() As String = hostName.Split("."c)
         If mHostnameSplitArray.Length > 3 Then
             'More than three pieces
             If mHostnameSplitArray(mHostnameSplitArray.Length - 2).Length > 3 Then
