@@ -46,7 +46,6 @@ Public Class UC_HitCounter
     ' Page_Load
     ' -------------------------------------------------------------------------------------------
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        _HitCounterSetting = New HitCounterInfo
         _HitCounter = New HitCounterController
 
         ' get module settings

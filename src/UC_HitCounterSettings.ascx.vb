@@ -95,7 +95,6 @@ Public Class UC_HitCounterSettings
 
     Protected Sub GetSettings()
 
-        _HitCounterSetting = New HitCounterInfo
         _HitCounter = New HitCounterController
 
         ' get module settings
@@ -103,7 +102,7 @@ Public Class UC_HitCounterSettings
         If Not _HitCounterSetting Is Nothing Then
 
             ' The hit counter could be found for the given module id. Bind data to edit fields.
-            txtNumberLength.Text = Val(_HitCounterSetting.NumberLength).ToString
+            txtNumberLength.Text = _HitCounterSetting.NumberLength.ToString
             txtTemplate.Text = _HitCounterSetting.Template
             ddHitOption.Items.FindByValue(_HitCounterSetting.HitOption.ToString).Selected = True
             txtInitialHits.Text = _HitCounterSetting.Hits.ToString
